@@ -40,12 +40,12 @@ Public Class DocZoomMetaData
 
     ' Shared Functions
     Public Shared Function Load(ByVal DocZoomFolderPath As String) As DocZoomMetaData
-        Dim s As String = System.IO.Path.Combine(DocZoomFolderPath, "DzSource\DocZoomMetaData.xml")
+        Dim s As String = System.IO.Path.Combine(DocZoomFolderPath, "DzSource", "DocZoomMetaData.xml")
         Return DocZoomMetaData.LoadFromFile(s)
     End Function
 
     Public Sub Save(ByVal DocZoomFolderPath As String)
-        Dim s As String = System.IO.Path.Combine(DocZoomFolderPath, "DzSource\DocZoomMetaData.xml")
+        Dim s As String = System.IO.Path.Combine(DocZoomFolderPath, "DzSource", "DocZoomMetaData.xml")
         SaveToUTF8TextFIle(s)
     End Sub
 
