@@ -33,6 +33,10 @@ Public Class DocZoomBuilderTests
             Assert.Empty(loaded.ItemList)
             Assert.Empty(loaded.AltPDFFilePathDictionary)
         Next
+
+        info.SourcePath = "in" & ChrW(12) & ".pdf"
+        Assert.Throws(Of InvalidOperationException)(Sub() info.ToXMLWithUTF8())
+        Assert.Throws(Of InvalidOperationException)(Sub() info.SaveToUTF8TextFIle(Path.Combine(dir, "b.xml")))
     End Sub
 
     <Fact>

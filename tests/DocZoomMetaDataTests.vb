@@ -14,6 +14,9 @@ Public Class DocZoomMetaDataTests
         Assert.Equal("Book", loaded.Title)
         Assert.Equal("Ann", loaded.Author)
         Assert.Equal({"red", "blue"}, loaded.TagList)
+
+        meta.Title = "Book" & ChrW(12)
+        Assert.Throws(Of InvalidOperationException)(Sub() meta.Save(folder))
     End Sub
 
     <Fact>

@@ -13,6 +13,8 @@ Public Class LicenseMessageTests
         Dim d = DeactivationInfo.LoadFromFile(Path.Combine(dir, "deactivation.xml"))
         Assert.Equal("C", d.Code)
         Assert.Equal(New DateTime(2026, 1, 2, 3, 4, 5), d.DeactivatedTime)
+        deactivation.Code = "C" & ChrW(12)
+        Assert.Throws(Of InvalidOperationException)(Sub() deactivation.SaveToUTF8TextFIle(Path.Combine(dir, "deactivation.xml")))
 
         Dim license = LicenseData.LoadFromXML(New LicenseData With {.ResultCode = 0, .License = "L"}.ToXML())
         Assert.Equal(0, license.ResultCode)

@@ -38,6 +38,13 @@ Public Class PdfTextIndexTests
         AssertSameIndex(SearchIndexInfo.LoadFromXML(index.ToXML()))
         AssertSameIndex(SearchIndexInfo.LoadFromXML(index.ToXMLWithoutPI()))
         Assert.StartsWith("<?xml version='1.0' encoding='utf-8'?>", File.ReadAllText(Path.Combine(dir, "b.xml")))
+
+        ' Text that XML cannot hold (a form feed) makes the UTF-8 save fail loudly, and the file can be saved again.
+        index.PageTextInfos(0).TextRuns(0).Text = "Hello" & ChrW(12)
+        Assert.Throws(Of InvalidOperationException)(Sub() index.SaveToUTF8TextFIle(Path.Combine(dir, "b.xml")))
+        index.PageTextInfos(0).TextRuns(0).Text = "Hello"
+        index.SaveToUTF8TextFIle(Path.Combine(dir, "b.xml"))
+        AssertSameIndex(SearchIndexInfo.LoadFromFile(Path.Combine(dir, "b.xml")))
     End Sub
 
     <Fact>

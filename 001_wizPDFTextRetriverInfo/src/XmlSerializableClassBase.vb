@@ -69,8 +69,8 @@ Public MustInherit Class XmlSerializableClassBase(Of T)
                 Return sb.ToString()
             End Using
         Catch ex As Exception
-            ' Any serialization failure returns an empty string instead of throwing.
-            Return ""
+            ' A serialization failure is passed on, so no caller saves an empty body as success.
+            Throw
         End Try
     End Function
     Public Sub SaveToFIle(ByVal sPath As String)
@@ -84,16 +84,16 @@ Public MustInherit Class XmlSerializableClassBase(Of T)
         SaveToFIle(sPath, System.Text.Encoding.UTF8)
     End Sub
     Public Sub SaveToFIle(ByVal sPath As String, encoding As Encoding)
-        Dim writer As StreamWriter = New StreamWriter(sPath, False, encoding)
+        Using writer As StreamWriter = New StreamWriter(sPath, False, encoding)
 
-        ' UTF-8 files get their own utf-8 declaration, since ToXML would declare utf-16.
-        If encoding.BodyName.ToLower = "utf-8" OrElse encoding.BodyName.ToLower = "utf8" Then
-            writer.Write("<?xml version='1.0' encoding='utf-8'?>" & vbCrLf)
-            writer.Write(ToXMLWithoutPI)
-        Else
-            writer.Write(ToXML())
-        End If
+            ' UTF-8 files get their own utf-8 declaration, since ToXML would declare utf-16.
+            If encoding.BodyName.ToLower = "utf-8" OrElse encoding.BodyName.ToLower = "utf8" Then
+                writer.Write("<?xml version='1.0' encoding='utf-8'?>" & vbCrLf)
+                writer.Write(ToXMLWithoutPI)
+            Else
+                writer.Write(ToXML())
+            End If
 
-        writer.Close()
+        End Using
     End Sub
 End Class

@@ -26,6 +26,7 @@ Public MustInherit Class XmlSerializableClassBase(Of T)
         oResult = CType(oSerializer.Deserialize(oSr), T)
 
         oSr.Close()
+
         oFs.Close()
 
         oSr = Nothing
@@ -68,8 +69,8 @@ Public MustInherit Class XmlSerializableClassBase(Of T)
                 Return sb.ToString()
             End Using
         Catch e As Exception
-            ' Any serialization failure yields an empty string instead of an exception.
-            Return ""
+            ' A serialization failure is passed on, so no caller saves an empty body as success.
+            Throw
         End Try
 
     End Function
@@ -86,16 +87,16 @@ Public MustInherit Class XmlSerializableClassBase(Of T)
     End Sub
 
     Public Sub SaveToFIle(ByVal sPath As String, ByVal encoding As System.Text.Encoding)
-        Dim oSw As New StreamWriter(sPath, False, encoding)
+        Using oSw As New StreamWriter(sPath, False, encoding)
 
-        ' ToXML would declare utf-16, which would not match UTF-8 bytes, so a utf-8 declaration is
-        ' written here instead.
-        If encoding.BodyName.ToLower() = "utf-8" OrElse encoding.BodyName.ToLower = "utf8" Then
-            oSw.Write("<?xml version='1.0' encoding='utf-8'?>" & vbCrLf)
-            oSw.Write(ToXMLWithoutPI())
-        Else
-            oSw.Write(ToXML())
-        End If
-        oSw.Close()
+            ' ToXML would declare utf-16, which would not match UTF-8 bytes, so a utf-8 declaration is
+            ' written here instead.
+            If encoding.BodyName.ToLower() = "utf-8" OrElse encoding.BodyName.ToLower = "utf8" Then
+                oSw.Write("<?xml version='1.0' encoding='utf-8'?>" & vbCrLf)
+                oSw.Write(ToXMLWithoutPI())
+            Else
+                oSw.Write(ToXML())
+            End If
+        End Using
     End Sub
 End Class

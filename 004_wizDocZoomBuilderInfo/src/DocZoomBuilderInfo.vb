@@ -150,9 +150,9 @@ Public Class DocZoomBuilderInfo
                 Return sb.ToString
             End Using
         Catch ex As Exception
-            ' Any serialization failure gives an empty string, so ToXMLWithUTF8 would return only
-            ' the declaration.
-            Return ""
+            ' A serialization failure is passed on, so neither ToXMLWithUTF8 nor a UTF-8 save gives
+            ' only the declaration as success.
+            Throw
         End Try
 
     End Function
@@ -183,15 +183,15 @@ Public Class DocZoomBuilderInfo
 
     Public Sub SaveToFIle(ByVal sPath As String, encoding As Encoding)
 
-        Dim oWriter As New IO.StreamWriter(sPath, False, encoding)
-        ' The declaration is written by hand because ToXML would declare utf-16.
-        If encoding.BodyName.ToLower() = "utf-8" OrElse encoding.BodyName.ToLower() = "utf8" Then
-            oWriter.Write("<?xml version='1.0' encoding='utf-8'?>" & vbCrLf)
-            oWriter.Write(ToXMLWithoutPI)
-        Else
-            oWriter.Write(ToXML)
-        End If
-        oWriter.Close()
+        Using oWriter As New IO.StreamWriter(sPath, False, encoding)
+            ' The declaration is written by hand because ToXML would declare utf-16.
+            If encoding.BodyName.ToLower() = "utf-8" OrElse encoding.BodyName.ToLower() = "utf8" Then
+                oWriter.Write("<?xml version='1.0' encoding='utf-8'?>" & vbCrLf)
+                oWriter.Write(ToXMLWithoutPI)
+            Else
+                oWriter.Write(ToXML)
+            End If
+        End Using
 
     End Sub
 

@@ -54,8 +54,8 @@ Public MustInherit Class XmlSerializableClassBase(Of T)
 
 
         Catch e As Exception
-            ' Any serialization failure yields an empty string, not an exception.
-            Return ""
+            ' A serialization failure is passed on, so no caller saves an empty body as success.
+            Throw
         End Try
 
     End Function
@@ -77,17 +77,17 @@ Public MustInherit Class XmlSerializableClassBase(Of T)
     End Sub
 
     Public Sub SaveToFIle(ByVal sPath As String, ByVal encoding As System.Text.Encoding)
-        Dim oSW As New StreamWriter(sPath, False, encoding)
-        ' A StringWriter reports UTF-16, so ToXML would declare utf-16. For UTF-8 the declaration
-        ' is written by hand instead.
-        If encoding.BodyName.ToLower() = "utf-8" OrElse encoding.BodyName.ToLower() = "utf8" Then
-            oSW.Write("<?xml version='1.0' encoding='utf-8'?>" & vbCrLf)
-            oSW.Write(ToXMLWithoutPI())
-        Else
-            oSW.Write(ToXML())
+        Using oSW As New StreamWriter(sPath, False, encoding)
+            ' A StringWriter reports UTF-16, so ToXML would declare utf-16. For UTF-8 the declaration
+            ' is written by hand instead.
+            If encoding.BodyName.ToLower() = "utf-8" OrElse encoding.BodyName.ToLower() = "utf8" Then
+                oSW.Write("<?xml version='1.0' encoding='utf-8'?>" & vbCrLf)
+                oSW.Write(ToXMLWithoutPI())
+            Else
+                oSW.Write(ToXML())
 
-        End If
-        oSW.Close()
+            End If
+        End Using
     End Sub
 
 End Class
