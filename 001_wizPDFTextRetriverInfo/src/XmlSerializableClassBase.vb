@@ -27,9 +27,12 @@ Public MustInherit Class XmlSerializableClassBase(Of T)
         ' FileShare.ReadWrite lets the file be read while another process has it open for
         ' writing; the reader takes the encoding from a byte order mark.
         Dim sr As StreamReader = New StreamReader(ofs, True)
-        objRet = oSerializer.Deserialize(sr)
-        sr.Close()
-        ofs.Close()
+        Try
+            objRet = oSerializer.Deserialize(sr)
+        Finally
+            sr.Close()
+            ofs.Close()
+        End Try
         sr = Nothing
         ofs = Nothing
         Return objRet
@@ -74,7 +77,8 @@ Public MustInherit Class XmlSerializableClassBase(Of T)
         End Try
     End Function
     Public Sub SaveToFIle(ByVal sPath As String)
-        Dim writer As StreamWriter = New StreamWriter(sPath, False)
+        ' Unicode bytes, as the utf-16 declaration from ToXML says.
+        Dim writer As StreamWriter = New StreamWriter(sPath, False, Encoding.Unicode)
 
         writer.Write(ToXML())
 

@@ -80,9 +80,12 @@ Public Class DeepZoomCollectionOption
 
         Dim ResultObject As DeepZoomCollectionOption
         Dim SR As New System.IO.StreamReader(FS, True)
-        ResultObject = oSerialize.Deserialize(sr)
-        sr.Close()
-        FS.Close()
+        Try
+            ResultObject = oSerialize.Deserialize(sr)
+        Finally
+            sr.Close()
+            FS.Close()
+        End Try
         FS = Nothing
         SR = Nothing
         Return ResultObject

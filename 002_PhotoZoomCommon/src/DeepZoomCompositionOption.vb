@@ -70,9 +70,12 @@ Public Class DeepZoomCompositionOption
         ' True detects the encoding from the byte order mark, which the default Unicode save
         ' writes.
         Dim SR As New System.IO.StreamReader(FS, True)
-        ResultObject = oSerialize.Deserialize(sr)
-        sr.Close()
-        FS.Close()
+        Try
+            ResultObject = oSerialize.Deserialize(sr)
+        Finally
+            sr.Close()
+            FS.Close()
+        End Try
         FS = Nothing
         SR = Nothing
         Return ResultObject

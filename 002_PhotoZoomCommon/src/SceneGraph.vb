@@ -101,9 +101,12 @@ Public Class SceneGraph
         ' True detects the encoding from the byte order mark, matching files saved with the
         ' Unicode default.
         Dim SR As New System.IO.StreamReader(FS, True)
-        ResultObject = oSerialize.Deserialize(sr)
-        sr.Close()
-        FS.Close()
+        Try
+            ResultObject = oSerialize.Deserialize(sr)
+        Finally
+            sr.Close()
+            FS.Close()
+        End Try
         FS = Nothing
         SR = Nothing
         Return ResultObject

@@ -23,11 +23,12 @@ Public MustInherit Class XmlSerializableClassBase(Of T)
         Dim oSr As New StreamReader(oFs, True)
         Dim oResult As T
 
-        oResult = CType(oSerializer.Deserialize(oSr), T)
-
-        oSr.Close()
-
-        oFs.Close()
+        Try
+            oResult = CType(oSerializer.Deserialize(oSr), T)
+        Finally
+            oSr.Close()
+            oFs.Close()
+        End Try
 
         oSr = Nothing
         oFs = Nothing
@@ -77,7 +78,8 @@ Public MustInherit Class XmlSerializableClassBase(Of T)
 
     Public Sub SaveToFIle(ByVal sPath As String)
 
-        Dim oSw As New StreamWriter(sPath, False)
+        ' Unicode bytes, as the utf-16 declaration from ToXML says.
+        Dim oSw As New StreamWriter(sPath, False, System.Text.Encoding.Unicode)
         oSw.Write(ToXML())
         oSw.Close()
     End Sub

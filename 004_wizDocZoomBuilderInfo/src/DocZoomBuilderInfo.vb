@@ -106,9 +106,13 @@ Public Class DocZoomBuilderInfo
 
         ' Byte order marks decide the encoding when present.
         Dim oReader As IO.StreamReader = New IO.StreamReader(oStream, True)
-        Dim oResult As DocZoomBuilderInfo = DirectCast(oSerializer.Deserialize(oReader), DocZoomBuilderInfo)
-        oReader.Close()
-        oStream.Close()
+        Dim oResult As DocZoomBuilderInfo
+        Try
+            oResult = DirectCast(oSerializer.Deserialize(oReader), DocZoomBuilderInfo)
+        Finally
+            oReader.Close()
+            oStream.Close()
+        End Try
         oReader = Nothing
         oStream = Nothing
         Return oResult
@@ -169,7 +173,8 @@ Public Class DocZoomBuilderInfo
 
     Public Sub SaveToFIle(ByVal sPath As String)
 
-        Dim oWriter As New IO.StreamWriter(sPath, False)
+        ' Unicode bytes, as the utf-16 declaration from ToXML says.
+        Dim oWriter As New IO.StreamWriter(sPath, False, Encoding.Unicode)
         oWriter.Write(ToXML)
         oWriter.Close()
 

@@ -18,9 +18,13 @@ Public MustInherit Class XmlSerializableClassBase(Of T)
         Dim oFS As New FileStream(sPath, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
         ' A byte order mark, if present, chooses the decoding.
         Dim oSR As New StreamReader(oFS, True)
-        Dim oReturn As T = oSerializer.Deserialize(oSR)
-        oSR.Close()
-        oFS.Close()
+        Dim oReturn As T
+        Try
+            oReturn = oSerializer.Deserialize(oSR)
+        Finally
+            oSR.Close()
+            oFS.Close()
+        End Try
         oSR = Nothing
         oFS = Nothing
         Return oReturn
@@ -67,7 +71,8 @@ Public MustInherit Class XmlSerializableClassBase(Of T)
     End Function
 
     Public Sub SaveToFIle(ByVal sPath As String)
-        Dim oSW As New StreamWriter(sPath, False)
+        ' Unicode bytes, as the utf-16 declaration from ToXML says.
+        Dim oSW As New StreamWriter(sPath, False, System.Text.Encoding.Unicode)
         oSW.Write(ToXML())
         oSW.Close()
     End Sub
