@@ -26,12 +26,12 @@ Public Class DeepZoomCollectionOption
 
     Private Shared oSerialize As New XmlSerializer(GetType(DeepZoomCollectionOption))
     Public Function ToXML() As String
-        Dim SR As New System.IO.StringWriter
+        Dim SW As New System.IO.StringWriter
         ' StringWriter reports UTF-16, so the XML declaration names utf-16.
-        oSerialize.Serialize(sr, Me)
-        Dim sXml As String = sr.ToString
-        sr.Close()
-        sr = Nothing
+        oSerialize.Serialize(SW, Me)
+        Dim sXml As String = SW.ToString
+        SW.Close()
+        SW = Nothing
         Return sXml
     End Function
 

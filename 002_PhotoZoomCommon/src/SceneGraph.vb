@@ -53,11 +53,11 @@ Public Class SceneGraph
 
 
     Public Function ToXML() As String
-        Dim SR As New System.IO.StringWriter
-        oSerialize.Serialize(sr, Me)
-        Dim sXml As String = sr.ToString
-        sr.Close()
-        sr = Nothing
+        Dim SW As New System.IO.StringWriter
+        oSerialize.Serialize(SW, Me)
+        Dim sXml As String = SW.ToString
+        SW.Close()
+        SW = Nothing
         Return sXml
     End Function
 
