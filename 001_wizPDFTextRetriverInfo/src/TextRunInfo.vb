@@ -64,26 +64,26 @@ Public Class TextRunInfo
     Public Sub UpdateGlyphPositionsString()
         GlyphPositionString = ""
         ' With no glyph positions the string stays empty.
-        Dim nStr As Int32 = 0
+        Dim nPercent As Int32 = 0
         ' A run at least 0.9 times as wide as it is high is treated as horizontal and stores X
         ' offsets; otherwise it stores Y offsets. Each offset is a rounded percentage of the
         ' run size, e.g. Left 100, Width 50 and glyph X 125 give 50.
         If Width >= Height * 0.9 Then
             For i As Int32 = 0 To GlyphPositions.Count - 1
-                nStr = CInt(((GlyphPositions(i).X - Left) / Width) * 100)
+                nPercent = CInt(((GlyphPositions(i).X - Left) / Width) * 100)
                 If i < GlyphPositions.Count - 1 Then
-                    GlyphPositionString &= nStr.ToString & ","
+                    GlyphPositionString &= nPercent.ToString & ","
                 Else
-                    GlyphPositionString &= nStr.ToString
+                    GlyphPositionString &= nPercent.ToString
                 End If
             Next
         Else
             For i As Int32 = 0 To GlyphPositions.Count - 1
-                nStr = CInt(((GlyphPositions(i).Y - Top) / Height) * 100)
+                nPercent = CInt(((GlyphPositions(i).Y - Top) / Height) * 100)
                 If i < GlyphPositions.Count - 1 Then
-                    GlyphPositionString &= nStr.ToString & ","
+                    GlyphPositionString &= nPercent.ToString & ","
                 Else
-                    GlyphPositionString &= nStr.ToString
+                    GlyphPositionString &= nPercent.ToString
                 End If
             Next
         End If

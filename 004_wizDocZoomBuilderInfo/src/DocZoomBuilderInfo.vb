@@ -20,7 +20,7 @@ Public Class DocZoomBuilderInfo
         ComponentOnly
     End Enum
 
-#Region " Property or Filed "
+#Region " Property or Field "
     <XmlAttribute()> _
     Public SourcePath As String = ""
 

@@ -40,13 +40,13 @@ Public Class DocZoomMetaData
 
     ' Shared Functions
     Public Shared Function Load(ByVal DocZoomFolderPath As String) As DocZoomMetaData
-        Dim s As String = System.IO.Path.Combine(DocZoomFolderPath, "DzSource", "DocZoomMetaData.xml")
-        Return DocZoomMetaData.LoadFromFile(s)
+        Dim sPath As String = System.IO.Path.Combine(DocZoomFolderPath, "DzSource", "DocZoomMetaData.xml")
+        Return DocZoomMetaData.LoadFromFile(sPath)
     End Function
 
     Public Sub Save(ByVal DocZoomFolderPath As String)
-        Dim s As String = System.IO.Path.Combine(DocZoomFolderPath, "DzSource", "DocZoomMetaData.xml")
-        SaveToUTF8TextFIle(s)
+        Dim sPath As String = System.IO.Path.Combine(DocZoomFolderPath, "DzSource", "DocZoomMetaData.xml")
+        SaveToUTF8TextFIle(sPath)
     End Sub
 
     Public Function ContainsTag(ByVal tag As String) As Boolean
