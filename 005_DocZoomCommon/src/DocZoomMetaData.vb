@@ -16,7 +16,6 @@ Public Class DocZoomMetaData
         End Get
         Set(ByVal value As String)
             Dim ss() As String
-            Dim s As String = value
             ' Pieces are trimmed and empty ones dropped: " a, ,b " gives ["a", "b"]. Duplicates
             ' are kept.
             ss = Split(value, ",")
