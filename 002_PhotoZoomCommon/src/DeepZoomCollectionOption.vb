@@ -107,8 +107,6 @@ Public Class DeepZoomCollectionOption
     ''' Deep copy by XML round trip.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim sXML As String
-        sXml = Me.ToXML
-        Return DeepZoomCollectionOption.LoadFromXML(sXML)
+        Return DeepZoomCollectionOption.LoadFromXML(Me.ToXML)
     End Function
 End Class

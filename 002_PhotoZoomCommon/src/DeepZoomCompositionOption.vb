@@ -97,8 +97,6 @@ Public Class DeepZoomCompositionOption
     ''' Deep copy by XML round trip.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim sXML As String
-        sXml = Me.ToXML
-        Return DeepZoomCompositionOption.LoadFromXML(sXML)
+        Return DeepZoomCompositionOption.LoadFromXML(Me.ToXML)
     End Function
 End Class

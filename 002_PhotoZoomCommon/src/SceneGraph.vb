@@ -126,9 +126,7 @@ Public Class SceneGraph
     ''' original.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim sXML As String
-        sXml = Me.ToXML
-        Return SceneGraph.LoadFromXML(sXML)
+        Return SceneGraph.LoadFromXML(Me.ToXML)
     End Function
 End Class
 

@@ -163,11 +163,7 @@ Public Class DocZoomBuilderInfo
 
     Public Function ToXMLWithUTF8() As String
 
-        Dim str As String = ""
-
-        str = "<?xml version='1.0' encoding='utf-8'?>" & vbCrLf
-
-        Return str & ToXMLWithoutPI()
+        Return "<?xml version='1.0' encoding='utf-8'?>" & vbCrLf & ToXMLWithoutPI()
 
     End Function
 

@@ -65,9 +65,7 @@ Public MustInherit Class XmlSerializableClassBase(Of T)
     End Function
 
     Public Function ToXMLWithUTF8() As String
-        Dim sResult As String = ""
-        sResult = "<?xml version='1.0' encoding='utf-8'?>" & vbCrLf
-        Return sResult & ToXMLWithoutPI()
+        Return "<?xml version='1.0' encoding='utf-8'?>" & vbCrLf & ToXMLWithoutPI()
     End Function
 
     Public Sub SaveToFIle(ByVal sPath As String)
