@@ -1,5 +1,4 @@
 Imports System.Collections.Generic
-Imports System.Security.Cryptography
 Imports System.Xml.Serialization
 
 Public Class SearchIndexInfo

@@ -1,5 +1,4 @@
 Imports System
-Imports System.ComponentModel
 Imports System.Xml.Serialization
 
 
